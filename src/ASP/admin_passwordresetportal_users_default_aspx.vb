@@ -7,6 +7,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Partial Public Class admin_passwordresetportal_users_default_aspx
         Inherits Global.admin_passwordresetportal_users_default
+        Implements System.Web.SessionState.IRequiresSessionState
 
         ''' <summary>
         ''' Builds the user-account page's control tree by hand, in the order the markup renders.
