@@ -21,7 +21,7 @@ Partial Class admin_passwordresetportal_users_default
                 Response.Redirect("/error/nonsecurityadmin.aspx",True)
             End If
 
-            QueryAvailableLicenses()
+            PasswordResetPortal.License.QueryAvailableLicenses()
 
             ' The button is hidden only when the stored total is exactly "0".
             If Session("TotalLicenseCount") = "0" Then
