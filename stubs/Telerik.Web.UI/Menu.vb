@@ -174,6 +174,8 @@ Namespace Telerik.Web.UI
                 writer.RenderEndTag()
             End If
             writer.WriteEncodedText(item.Text)
+            ' An item that only opens others shows the skin's arrow, so that it can be seen without its image.
+            If item.Text = "" AndAlso item.Items.Count > 0 Then writer.Write("&#9662;")
             writer.RenderEndTag()
             If item.Items.Count > 0 Then RenderGroup(writer, item.Items, path & ":", False)
             writer.RenderEndTag()
