@@ -322,8 +322,10 @@ Namespace Telerik.Web.UI
             Dim rows As New List(Of DataRowView)()
             If table IsNot Nothing Then
                 table.CaseSensitive = GroupingSettings.CaseSensitive
+                Dim filters As List(Of KeyValuePair(Of GridColumn, KeyValuePair(Of GridKnownFunction, String))) =
+                    FilterableColumns().Select(Function(column) New KeyValuePair(Of GridColumn, KeyValuePair(Of GridKnownFunction, String))(column, FilterState(column))).ToList()
                 For Each row As DataRowView In New DataView(table) With {.Sort = SortExpression}
-                    If FilterableColumns().All(Function(column) Matches(row(column.DataField), FilterState(column), column.DataType)) Then rows.Add(row)
+                    If filters.All(Function(f) Matches(row(f.Key.DataField), f.Value, f.Key.DataType)) Then rows.Add(row)
                 Next
             End If
             ViewState("RowCount") = rows.Count
