@@ -8,8 +8,8 @@ Partial Class admin_passwordresetportal_users_default
     Inherits System.Web.UI.Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Passwordstate.Common.QuerySessionStatus(Page.Request.Url.AbsolutePath)
         If Not Page.IsPostBack Then
-            Passwordstate.Common.QuerySessionStatus(Page.Request.Url.AbsolutePath)
             
             litHead.Text = Environment.NewLine + Passwordstate.Common.ReturnCSSStyling()
 
@@ -253,7 +253,7 @@ Partial Class admin_passwordresetportal_users_default
             Case "0"
                 RadGrid1.AllowPaging = False
             Case "Save"
-                value = CStr(RadGrid1.PageSize)
+                value = If(RadGrid1.AllowPaging, CStr(RadGrid1.PageSize), "0")
             Case Else
                 RadGrid1.AllowPaging = True
                 RadGrid1.PageSize = CInt(value)

@@ -41,6 +41,10 @@ Public Class PageTests
 
         again.PostBack("GridActionsComboBox", "", "GridActionsComboBox", "0")
         Assert.Equal(25, again.UserIDs().Length)
+        Dim all As PortalClient = PortalClient.SignedIn("admin", "1280x1024").Open()
+        Assert.Equal(25, all.UserIDs().Length)
+        ' Saving while all records show keeps all records.
+        all.PostBack("GridActionsComboBox", "", "GridActionsComboBox", "Save")
         Assert.Equal(25, PortalClient.SignedIn("admin", "1280x1024").Open().UserIDs().Length)
     End Sub
 

@@ -10,8 +10,10 @@ Public Class UserTests
         Db.AddUser("anna", "Anna", "Stone")
         Db.AddUser("bob", "Bob", "Smith", "bob@ANNEX.org")
         Db.AddUser("carl", "Carl", "Young")
+        Db.AddUser("dora", "Dora", "Łukasiewicz")
 
         Dim client As PortalClient = PortalClient.SignedIn("admin").Open()
+        Assert.Equal({"dora"}, client.PostBack("SearchButton", "", "UserSearch", "łukas").UserIDs())
         Assert.Equal({"ann", "anna", "bob"}, client.PostBack("SearchButton", "", "UserSearch", "ANN").UserIDs())
         Assert.Equal({"anna", "bob"}, client.PostBack("SearchButton", "", "UserSearch", "ann", "AccountStatusFilter", "2").UserIDs())
         Assert.Equal({"ann"}, client.PostBack("SearchButton", "", "AccountStatusFilter", "1").UserIDs())
@@ -33,6 +35,11 @@ Public Class UserTests
         Assert.Equal({"bob"}, client.UserIDs())
         Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM VerificationPolicyUsers"))
         Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM DebugInfo WHERE Message LIKE '%ann (Ann Lee)%'"))
+
+        ' Once the session has ended, the page's postbacks go to sign-in and change nothing.
+        Dim ended As PortalClient = New PortalClient() With {.Html = client.Html}.ClickMenu("bob", "Delete")
+        Assert.Equal("/signin.aspx?ReturnUrl=%2fadmin%2fpasswordresetportal%2fusers%2fdefault.aspx", ended.Location)
+        Assert.Equal(1L, Db.Scalar("SELECT COUNT(*) FROM PasswordResetPortalUsers"))
     End Sub
 
     <Fact>

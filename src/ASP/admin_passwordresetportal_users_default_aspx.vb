@@ -691,10 +691,9 @@ Namespace ASP
         Public Sub BindUserIDLinkButton(ByVal sender As Object, ByVal e As EventArgs)
             Dim button As WebControls.LinkButton = CType(sender, WebControls.LinkButton)
             Dim container As GridItem = CType(button.BindingContainer, GridItem)
-            ' The argument is HTML-encoded, so the command handler gets the encoded form. For
-            ' example, a UserID of a&b arrives as a&amp;b. ToString throws if the field is
-            ' Nothing.
-            button.CommandArgument = Convert.ToString(HttpUtility.HtmlEncode(Eval("UserID").ToString()), System.Globalization.CultureInfo.CurrentCulture)
+            ' The argument is kept in view state, not written into the markup, so the command
+            ' handler gets the UserID as it is. ToString throws if the field is Nothing.
+            button.CommandArgument = Convert.ToString(Eval("UserID").ToString(), System.Globalization.CultureInfo.CurrentCulture)
         End Sub
 
         Private Function BuildUserIDTemplateTrailLiteral() As LiteralControl

@@ -1,4 +1,6 @@
 -- The tables that the User Account Management page uses. No data rows: no licence row ever.
+ALTER DATABASE CHARACTER SET utf8mb4;
+
 CREATE TABLE Licenses (
     LicenseType VARCHAR(100) NOT NULL PRIMARY KEY,
     NoLicenses INT NOT NULL
