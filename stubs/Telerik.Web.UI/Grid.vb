@@ -151,11 +151,24 @@ Namespace Telerik.Web.UI
         Public ReadOnly Property SortExpressions As GridSortExpressionCollection
         Public ReadOnly Property GroupByExpressions As New GridGroupByExpressionCollection()
 
-        ''' <summary>The DataKeyNames' values of each item of the current page, by item index.</summary>
-        Public ReadOnly Property DataKeyValues As Hashtable()
+        Public ReadOnly Property DataKeyValues As GridDataKeyArray
             Get
-                Dim keys As ArrayList = _owner.DataKeys
-                Return If(keys Is Nothing, New Hashtable() {}, CType(keys.ToArray(GetType(Hashtable)), Hashtable()))
+                Return New GridDataKeyArray(If(_owner.DataKeys, New ArrayList()))
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The DataKeyNames' values of each item of the current page, by item index, read in place.</summary>
+    Public Class GridDataKeyArray
+        Private ReadOnly _keys As ArrayList
+
+        Friend Sub New(keys As ArrayList)
+            _keys = keys
+        End Sub
+
+        Default Public ReadOnly Property Item(index As Integer) As Hashtable
+            Get
+                Return CType(_keys(index), Hashtable)
             End Get
         End Property
     End Class
