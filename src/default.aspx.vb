@@ -101,7 +101,7 @@ Partial Class admin_passwordresetportal_users_default
 
     Protected Sub RadMenu1_ItemClick(ByVal sender As Object, ByVal e As Telerik.Web.UI.RadMenuEventArgs)
         Dim VerificationPolicyID As String = ""
-        Dim linkID As String = e.Item.Value.ToString()
+        Dim linkID As String = e.Item.Value
         ' Fields are read by position, so this order must match the string built in ItemDataBound:
         ' 0 UserID, 1 FirstName, 2 Surname, 3 Enrolled, 4 EmailAddress. A field containing "¿"
         ' would shift every later index.
@@ -112,15 +112,14 @@ Partial Class admin_passwordresetportal_users_default
 
         ' Branches on the item's display text, so these labels must stay identical to the ones
         ' looked up in ItemDataBound.
-        Select Case CType(e.Item.Text, String)
+        Select Case e.Item.Text
 
             Case "Delete"
                 PasswordResetPortal.User.DeleteUserAccount(values(0), values(1), values(2))
                 RadGrid1.Rebind()
 
             Case "Send Enrollment Email 1"
-                Dim dt As New DataTable
-                dt = PasswordResetPortal.VerificationPolicy.QueryVerificationPolicyForUser(values(0))
+                Dim dt As DataTable = PasswordResetPortal.VerificationPolicy.QueryVerificationPolicyForUser(values(0))
                 If dt.Rows.Count <> 0 Then
 
                     ' If the user has more than one policy row, the ID from the last row is the
@@ -134,16 +133,15 @@ Partial Class admin_passwordresetportal_users_default
                     PasswordResetPortal.VerificationPolicy.SendEnrollmentEmailToUser(VerificationPolicyID, 1, values(0), values(4), values(1))
                     RadGrid1.Rebind()
                     Dim script As String = "displayPopupMessage('Email Notification Successfully Sent');"
-                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script.ToString(), True)
+                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
                 Else
                     Dim script As String = "alert('There is no Verification Policy applied for the user, so the email cannot be sent.');"
-                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script.ToString(), True)
+                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
                 End If
                 dt.Dispose()
 
             Case "Send Enrollment Email 2"
-                Dim dt As New DataTable
-                dt = PasswordResetPortal.VerificationPolicy.QueryVerificationPolicyForUser(values(0))
+                Dim dt As DataTable = PasswordResetPortal.VerificationPolicy.QueryVerificationPolicyForUser(values(0))
                 If dt.Rows.Count <> 0 Then
 
                     For Each r As DataRow In dt.Rows
@@ -153,16 +151,15 @@ Partial Class admin_passwordresetportal_users_default
                     PasswordResetPortal.VerificationPolicy.SendEnrollmentEmailToUser(VerificationPolicyID, 2, values(0), values(4), values(1))
                     RadGrid1.Rebind()
                     Dim script As String = "displayPopupMessage('Email Notification Successfully Sent');"
-                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script.ToString(), True)
+                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
                 Else
                     Dim script As String = "alert('There is no Verification Policy applied for the user, so the email cannot be sent.');"
-                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script.ToString(), True)
+                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
                 End If
                 dt.Dispose()
 
             Case "Send Enrollment Email 3"
-                Dim dt As New DataTable
-                dt = PasswordResetPortal.VerificationPolicy.QueryVerificationPolicyForUser(values(0))
+                Dim dt As DataTable = PasswordResetPortal.VerificationPolicy.QueryVerificationPolicyForUser(values(0))
                 If dt.Rows.Count <> 0 Then
 
                     For Each r As DataRow In dt.Rows
@@ -172,10 +169,10 @@ Partial Class admin_passwordresetportal_users_default
                     PasswordResetPortal.VerificationPolicy.SendEnrollmentEmailToUser(VerificationPolicyID, 3, values(0), values(4), values(1))
                     RadGrid1.Rebind()
                     Dim script As String = "displayPopupMessage('Email Notification Successfully Sent');"
-                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script.ToString(), True)
+                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
                 Else
                     Dim script As String = "alert('There is no Verification Policy applied for the user, so the email cannot be sent.');"
-                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script.ToString(), True)
+                    ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
                 End If
                 dt.Dispose()
 
@@ -191,11 +188,11 @@ Partial Class admin_passwordresetportal_users_default
             Dim menu As RadMenu = CType(e.Item.FindControl("RadMenu1"), RadMenu)
 
             ' These keys must be listed in the grid's DataKeyNames, or the lookup fails.
-            Dim accountUserID As String = CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex)("UserID").ToString()
-            Dim firstName As String = CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex)("FirstName").ToString()
-            Dim surname As String = CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex)("Surname").ToString()
-            Dim enrolled As String = CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex)("Enrolled").ToString()
-            Dim emailAddress As String = CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex)("EmailAddress").ToString()
+            Dim accountUserID As String = e.Item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)("UserID").ToString()
+            Dim firstName As String = e.Item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)("FirstName").ToString()
+            Dim surname As String = e.Item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)("Surname").ToString()
+            Dim enrolled As String = e.Item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)("Enrolled").ToString()
+            Dim emailAddress As String = e.Item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)("EmailAddress").ToString()
             ' Packs the row keys into each menu item's Value, joined with "¿", for
             ' RadMenu1_ItemClick to split. For example, "42¿Ann¿Lee¿True¿ann@x" gives values(4) =
             ' "ann@x".
@@ -234,9 +231,9 @@ Partial Class admin_passwordresetportal_users_default
 
     Protected Sub RadGrid1_ItemCommand(source As Object, e As GridCommandEventArgs) Handles RadGrid1.ItemCommand
 
-        Select Case CType(e, GridCommandEventArgs).CommandName
+        Select Case e.CommandName
             Case "EditUser"
-                Session("ForUserID") = CType(e, GridCommandEventArgs).CommandArgument
+                Session("ForUserID") = e.CommandArgument
                 Response.Redirect("edit.aspx")
         End Select
 
@@ -268,7 +265,7 @@ Partial Class admin_passwordresetportal_users_default
         GridActionsComboBox.SelectedValue = "Grid Layout Actions..."
 
         Dim script As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script.ToString(), True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
     End Sub
 
     Protected Sub ImportADButton_Click(sender As Object, e As EventArgs) Handles ImportADButton.Click
@@ -346,7 +343,7 @@ Partial Class admin_passwordresetportal_users_default
                 RadGrid1.Rebind()
 
                 Dim script As String = "displayPopupMessage(""User Accounts have been successfully deleted."");"
-                ScriptManager.RegisterStartupScript(Me, Me.GetType(), "javascriptFunction", script.ToString(), True)
+                ScriptManager.RegisterStartupScript(Me, Me.GetType(), "javascriptFunction", script, True)
 
             End If
 
@@ -367,7 +364,7 @@ Partial Class admin_passwordresetportal_users_default
     Protected Sub ExportButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExportButton.Click
 
         Dim includeHeader As Boolean = False
-        Dim dataTable As DataTable = PasswordResetPortal.User.QueryUsers("", CType(UserSearch.Text, String), CType(AccountStatusFilter.SelectedValue, String))
+        Dim dataTable As DataTable = PasswordResetPortal.User.QueryUsers("", UserSearch.Text, AccountStatusFilter.SelectedValue)
         Dim dateFormat As String = "G"
         Dim firstNameCol As String = ""
         Dim surnameCol As String = ""
