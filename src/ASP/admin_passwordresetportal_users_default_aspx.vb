@@ -669,8 +669,7 @@ Namespace ASP
         ''' </summary>
         Public Sub BindUserIDText(ByVal sender As Object, ByVal e As EventArgs)
             Dim literal As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            Dim container As GridItem = CType(literal.BindingContainer, GridItem)
-            literal.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(Eval("UserID")), System.Globalization.CultureInfo.CurrentCulture))
+            literal.SetDataBoundString(0, HttpUtility.HtmlEncode(Eval("UserID")))
         End Sub
 
         Private Function BuildUserIDLinkButton() As WebControls.LinkButton
@@ -690,10 +689,9 @@ Namespace ASP
 
         Public Sub BindUserIDLinkButton(ByVal sender As Object, ByVal e As EventArgs)
             Dim button As WebControls.LinkButton = CType(sender, WebControls.LinkButton)
-            Dim container As GridItem = CType(button.BindingContainer, GridItem)
             ' The argument is kept in view state, not written into the markup, so the command
             ' handler gets the UserID as it is. ToString throws if the field is Nothing.
-            button.CommandArgument = Convert.ToString(Eval("UserID").ToString(), System.Globalization.CultureInfo.CurrentCulture)
+            button.CommandArgument = Eval("UserID").ToString()
         End Sub
 
         Private Function BuildUserIDTemplateTrailLiteral() As LiteralControl
@@ -734,9 +732,8 @@ Namespace ASP
 
         Public Sub BindFirstNameText(ByVal sender As Object, ByVal e As EventArgs)
             Dim literal As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            Dim container As GridItem = CType(literal.BindingContainer, GridItem)
             ' A DBNull field renders as an empty name. Nothing throws at ToString.
-            literal.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(Eval("FirstName").ToString()), System.Globalization.CultureInfo.CurrentCulture))
+            literal.SetDataBoundString(0, HttpUtility.HtmlEncode(Eval("FirstName").ToString()))
         End Sub
 
         Private Sub BuildFirstNameTemplate(ByVal ctrl As Control)
@@ -770,8 +767,7 @@ Namespace ASP
 
         Public Sub BindSurnameText(ByVal sender As Object, ByVal e As EventArgs)
             Dim literal As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            Dim container As GridItem = CType(literal.BindingContainer, GridItem)
-            literal.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(Eval("Surname").ToString()), System.Globalization.CultureInfo.CurrentCulture))
+            literal.SetDataBoundString(0, HttpUtility.HtmlEncode(Eval("Surname").ToString()))
         End Sub
 
         Private Sub BuildSurnameTemplate(ByVal ctrl As Control)
@@ -808,11 +804,10 @@ Namespace ASP
 
         Public Sub BindEmailLink(ByVal sender As Object, ByVal e As EventArgs)
             Dim literal As DataBoundLiteralControl = CType(sender, DataBoundLiteralControl)
-            Dim container As GridItem = CType(literal.BindingContainer, GridItem)
             ' HtmlEncode turns a double quote into &quot;, so a quote in the address stays inside
             ' the href value.
-            literal.SetDataBoundString(0, Convert.ToString(HttpUtility.HtmlEncode(Eval("EmailAddress").ToString()), System.Globalization.CultureInfo.CurrentCulture))
-            literal.SetDataBoundString(1, Convert.ToString(HttpUtility.HtmlEncode(Eval("EmailAddress").ToString()), System.Globalization.CultureInfo.CurrentCulture))
+            literal.SetDataBoundString(0, HttpUtility.HtmlEncode(Eval("EmailAddress").ToString()))
+            literal.SetDataBoundString(1, HttpUtility.HtmlEncode(Eval("EmailAddress").ToString()))
         End Sub
 
         Private Sub BuildEmailTemplate(ByVal ctrl As Control)
@@ -1362,8 +1357,8 @@ Namespace ASP
             ' This is set before any child control exists, so the whole page's view state is
             ' encrypted. That includes the five grid data-key values kept for every row.
             ctrl.ViewStateEncryptionMode = ViewStateEncryptionMode.Always
-            ' This runs before any control is created, so the CurrentCulture used by the
-            ' Convert.ToString calls in the bind handlers is the page's culture.
+            ' This runs before any control is created, so the CurrentCulture the bind handlers
+            ' format values in is the page's culture.
             InitializeCulture()
             Dim parser As IParserAccessor = ctrl
             parser.AddParsedSubObject(BuildDocTypeLiteral())
