@@ -101,11 +101,11 @@ Partial Class admin_passwordresetportal_users_default
 
     Protected Sub RadMenu1_ItemClick(ByVal sender As Object, ByVal e As Telerik.Web.UI.RadMenuEventArgs)
         Dim VerificationPolicyID As String = ""
-        Dim linkID As String = e.Item.Value
+        Dim packedValues As String = e.Item.Value
         ' Fields are read by position, so this order must match the string built in ItemDataBound:
         ' 0 UserID, 1 FirstName, 2 Surname, 3 Enrolled, 4 EmailAddress. A field containing "¿"
         ' would shift every later index.
-        Dim values() As String = linkID.Split("¿"c)
+        Dim values() As String = packedValues.Split("¿"c)
         Session("ForUserID") = values(0)
         Session("ForFirstName") = values(1)
         Session("ForSurname") = values(2)
@@ -196,12 +196,12 @@ Partial Class admin_passwordresetportal_users_default
             ' Packs the row keys into each menu item's Value, joined with "¿", for
             ' RadMenu1_ItemClick to split. For example, "42¿Ann¿Lee¿True¿ann@x" gives values(4) =
             ' "ann@x".
-            Dim parentMenus As String = accountUserID + "¿" + firstName + "¿" + surname + "¿" + enrolled + "¿" + emailAddress
+            Dim packedValues As String = accountUserID + "¿" + firstName + "¿" + surname + "¿" + enrolled + "¿" + emailAddress
 
-            menu.FindItemByText("Delete").Value = parentMenus
-            menu.FindItemByText("Send Enrollment Email 1").Value = parentMenus
-            menu.FindItemByText("Send Enrollment Email 2").Value = parentMenus
-            menu.FindItemByText("Send Enrollment Email 3").Value = parentMenus
+            menu.FindItemByText("Delete").Value = packedValues
+            menu.FindItemByText("Send Enrollment Email 1").Value = packedValues
+            menu.FindItemByText("Send Enrollment Email 2").Value = packedValues
+            menu.FindItemByText("Send Enrollment Email 3").Value = packedValues
 
             ' With no email address, reminders cannot be sent, so those items are disabled and the
             ' tooltip explains why.
