@@ -16,7 +16,7 @@ Namespace ASP
         ''' </summary>
         Private Shared initialized As Boolean
         Private Shared stringResource As Object
-        Private Shared fileDependencies As Object
+        Private Shared wrappedFileDependencies As Object
 
         Public Sub New()
             Me.AppRelativeVirtualPath = "~/admin/passwordresetportal/users/default.aspx"
@@ -27,7 +27,7 @@ Namespace ASP
                 Dim dependencies(1) As String
                 dependencies(0) = "~/admin/passwordresetportal/users/default.aspx"
                 dependencies(1) = "~/admin/passwordresetportal/users/default.aspx.vb"
-                fileDependencies = GetWrappedFileDependencies(dependencies)
+                wrappedFileDependencies = GetWrappedFileDependencies(dependencies)
                 initialized = True
             End If
             ' ScriptTimeout is in seconds, so 30,000,000 is about 347 days. Unlike the block
@@ -1379,7 +1379,7 @@ Namespace ASP
             MyBase.FrameworkInitialize()
             Me.SetStringResourcePointer(stringResource, 0)
             BuildControlTree(Me)
-            AddWrappedFileDependencies(fileDependencies)
+            AddWrappedFileDependencies(wrappedFileDependencies)
             ' After this call, any posted value that looks like markup throws
             ' HttpRequestValidationException when first read. A user search of "<b" fails that way
             ' instead of returning results.
