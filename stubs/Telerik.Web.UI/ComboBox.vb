@@ -24,27 +24,14 @@ Namespace Telerik.Web.UI
         Inherits ObjectModel.Collection(Of RadComboBoxItem)
     End Class
 
+    ''' <summary>The page reads the new choice from the combo box itself.</summary>
     Public Class RadComboBoxSelectedIndexChangedEventArgs
         Inherits EventArgs
-
-        Public Sub New(text As String, oldText As String, value As String, oldValue As String)
-            Me.Text = text
-            Me.OldText = oldText
-            Me.Value = value
-            Me.OldValue = oldValue
-        End Sub
-
-        Public ReadOnly Property Text As String
-        Public ReadOnly Property OldText As String
-        Public ReadOnly Property Value As String
-        Public ReadOnly Property OldValue As String
     End Class
 
     Public Class RadComboBox
         Inherits WebControl
         Implements IPostBackDataHandler
-
-        Private _oldIndex As Integer
 
         Public Sub New()
             MyBase.New(HtmlTextWriterTag.Select)
@@ -109,14 +96,12 @@ Namespace Telerik.Web.UI
         Public Function LoadPostData(postDataKey As String, postCollection As Specialized.NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
             Dim index As Integer = IndexOfValue(postCollection(postDataKey))
             If index < 0 OrElse index = SelectedIndex Then Return False
-            _oldIndex = SelectedIndex
             SelectedIndex = index
             Return True
         End Function
 
         Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
-            Dim item As RadComboBoxItem = Items(SelectedIndex), oldItem As RadComboBoxItem = Items(_oldIndex)
-            RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs(item.Text, oldItem.Text, item.Value, oldItem.Value))
+            RaiseEvent SelectedIndexChanged(Me, New RadComboBoxSelectedIndexChangedEventArgs())
         End Sub
     End Class
 End Namespace
